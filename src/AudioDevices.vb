@@ -58,6 +58,21 @@ End Structure
     Dim Scope As Scopes
     Dim HwProfile As Int32
 End Structure
+
+''' <summary>
+''' SetupAPI install function codes (DIF_*) passed in the class install header.
+''' </summary>
+Friend Enum DiFunction
+    PropertyChange = &H12
+End Enum
+
+''' <summary>
+''' SetupAPI state changes (DICS_*) for a property change request.
+''' </summary>
+Friend Enum StateChangeAction
+    Enable = 1
+    Disable = 2
+End Enum
 <Flags()>
 Public Enum EndPointHardwareSupportFlags
     SupportsVolume = 1
