@@ -66,11 +66,11 @@ Public Class IsVisible2VisibilityConverter
                      ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) _
                      As Object Implements IValueConverter.Convert
 
-        ' True gives Hidden and False gives Visible; the bound value must be a Boolean.
+        ' True gives Visible and False gives Hidden; the bound value must be a Boolean.
         If CType(value, Boolean) Then
-            Return Visibility.Hidden
-        Else
             Return Visibility.Visible
+        Else
+            Return Visibility.Hidden
         End If
     End Function
 
