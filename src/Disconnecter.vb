@@ -316,7 +316,16 @@ Public Class Disconnecter
             tcpTablePtr = Marshal.AllocCoTaskMem(tcpTableLength)
             tablePtrAllocated = True
 
-            GetTcpTable(tcpTablePtr, tcpTableLength, False)
+            ' A connection opened since the first call makes the buffer too small (122): the call
+            ' then writes the new size, and the buffer grows to it.
+            Dim ret As Integer = GetTcpTable(tcpTablePtr, tcpTableLength, False)
+            While ret = 122
+                tcpTablePtr = Marshal.ReAllocCoTaskMem(tcpTablePtr, tcpTableLength)
+                ret = GetTcpTable(tcpTablePtr, tcpTableLength, False)
+            End While
+            If ret <> 0 Then
+                Throw New Exception("GetTcpTable failed (" & ret & ")")
+            End If
 
             ' The buffer starts with a 4-byte entry count, followed by the rows back to back.
             Dim numEntries As Integer = Marshal.ReadInt32(tcpTablePtr)
@@ -336,8 +345,8 @@ Public Class Disconnecter
             Return tcpTable
 
         Catch ex As Exception
-            ' Any failure returns Nothing; CheckAndClose tests for it.
-            Return Nothing
+            ' Any failure returns an empty table, so the callers find no connection.
+            Return New MIB_TCPROW() {}
         Finally
             ' The rows were copied into managed structs above, so the returned array does not
             ' refer to this buffer after it is freed.
@@ -412,10 +421,15 @@ Public Class Disconnecter
             strIP_Stop(3) = "254"
         End If
 
-        For a As Integer = Integer.Parse(strIP_Start(0)) To Integer.Parse(strIP_Stop(0))
-            For b As Integer = Integer.Parse(strIP_Start(1)) To Integer.Parse(strIP_Stop(1))
-                For c As Integer = Integer.Parse(strIP_Start(2)) To Integer.Parse(strIP_Stop(2))
-                    For d As Integer = Integer.Parse(strIP_Start(3)) To Integer.Parse(strIP_Stop(3))
+        ' An octet starts at the start's own only while the octets before it are the start's, and
+        ' stops at the end's own only while those before it are the end's; else it runs 0 to 255,
+        ' so a range that crosses an octet lists every address in between.
+        Dim first As Integer() = Array.ConvertAll(strIP_Start, Function(x) Integer.Parse(x))
+        Dim last As Integer() = Array.ConvertAll(strIP_Stop, Function(x) Integer.Parse(x))
+        For a As Integer = first(0) To last(0)
+            For b As Integer = If(a = first(0), first(1), 0) To If(a = last(0), last(1), 255)
+                For c As Integer = If(a = first(0) AndAlso b = first(1), first(2), 0) To If(a = last(0) AndAlso b = last(1), last(2), 255)
+                    For d As Integer = If(a = first(0) AndAlso b = first(1) AndAlso c = first(2), first(3), 0) To If(a = last(0) AndAlso b = last(1) AndAlso c = last(2), last(3), 255)
                         rtnValue.Add(String.Format("{0}.{1}.{2}.{3}", a, b, c, d))
                     Next
                 Next

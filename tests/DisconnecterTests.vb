@@ -94,6 +94,7 @@ Public Class DisconnecterTests
         Assert.True(Disconnecter.IsInRange("10.0.0.1", "10.0.0.9", "10.0.0.9"))
         Assert.False(Disconnecter.IsInRange("10.0.0.1", "10.0.0.9", "10.0.1.0"))
         Assert.Equal(New Object() {"10.0.0.1", "10.0.0.2", "10.0.0.3"}, Disconnecter.LoopAddressRange("10.0.0.1", "10.0.0.3").ToArray())
+        Assert.Equal(New Object() {"10.0.0.254", "10.0.0.255", "10.0.1.0", "10.0.1.1"}, Disconnecter.LoopAddressRange("10.0.0.254", "10.0.1.1").ToArray())
 
         Dim hostsLine As String = File.ReadAllLines("/etc/hosts").First(Function(l) l.StartsWith("127.0.0.1"))
         Dim expected As String = hostsLine.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)(1)

@@ -50,24 +50,18 @@ static tcp_row *read_table(int *count) {
     return rows;
 }
 
-/* A buffer too small for the table gets the size needed and 122. It is still filled with the rows
-   that fit, so that a caller which sized it by a first call while a connection opened reads a
-   count and rows, never leftover memory. */
+/* A buffer too small for the table gets the size needed and 122, and is left as it was. */
 int GetTcpTable(void *pTcpTable, int *pdwSize, int bOrder) {
-    int count, fit, result = 0;
+    int count, result = 0;
     tcp_row *rows = read_table(&count);
     int needed = (int)sizeof(int) + count * (int)sizeof(tcp_row);
     (void)bOrder;
     if (pTcpTable == NULL || *pdwSize < needed) {
-        fit = pTcpTable == NULL || *pdwSize < (int)sizeof(int) ? -1 : (*pdwSize - (int)sizeof(int)) / (int)sizeof(tcp_row);
         *pdwSize = needed;
         result = ERROR_INSUFFICIENT_BUFFER;
     } else {
-        fit = count;
-    }
-    if (fit >= 0) {
-        *(int *)pTcpTable = fit;
-        if (fit > 0) memcpy((char *)pTcpTable + sizeof(int), rows, fit * sizeof(tcp_row));
+        *(int *)pTcpTable = count;
+        if (count > 0) memcpy((char *)pTcpTable + sizeof(int), rows, count * sizeof(tcp_row));
     }
     free(rows);
     return result;
