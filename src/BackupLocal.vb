@@ -55,16 +55,16 @@ Public Class BackupLocal
                 trgZip = destinationPath & "\" & Path.GetFileNameWithoutExtension(sourcePath) & "(" & cnt & ")_" & DateTime.Now.ToString("yyyy-MM-dd") & ".zip"
                 cnt += 1
             End While
-            Dim zip As New Utilities.Zip.ZipFile(trgZip)
-            ' An empty password leaves the archive unencrypted.
-            If PASsettings.LocalBackupZipPass.Length > 0 Then
-                zip.Password = PASsettings.LocalBackupZipPass
-            End If
-            ' Entries are rooted at the folder's name, so extracting recreates the folder. The
-            ' extension is stripped, so a folder "My.Docs" becomes "My".
-            zip.AddDirectory(sourcePath, Path.GetFileNameWithoutExtension(sourcePath))
-            zip.Save()
-            zip.Dispose()
+            Using zip As New Utilities.Zip.ZipFile(trgZip)
+                ' An empty password leaves the archive unencrypted.
+                If PASsettings.LocalBackupZipPass.Length > 0 Then
+                    zip.Password = PASsettings.LocalBackupZipPass
+                End If
+                ' Entries are rooted at the folder's name, so extracting recreates the folder. The
+                ' extension is stripped, so a folder "My.Docs" becomes "My".
+                zip.AddDirectory(sourcePath, Path.GetFileNameWithoutExtension(sourcePath))
+                zip.Save()
+            End Using
             RaiseEvent BackupLocal_Status("Local backup: '" + Path.GetFileNameWithoutExtension(sourcePath) + "' finished.")
         Catch ex As Exception
             RaiseEvent BackupLocal_Status("Local backup failed!")
@@ -125,8 +125,11 @@ Public Class BackupLocal
     End Sub
 
     Private Sub tBackup_Tick(sender As Object, e As EventArgs) Handles tBackup.Tick
-        ' Stops further ticks when there is nothing to back up or local backup is off.
-        If alBackupLocal.Count = 0 OrElse PASsettings.LocalBackup = False Then StopService()
+        ' Stops further ticks and this one when there is nothing to back up or local backup is off.
+        If alBackupLocal.Count = 0 OrElse PASsettings.LocalBackup = False Then
+            StopService()
+            Exit Sub
+        End If
         ' Plain string compare on the 24-hour "HH:mm" form, so the setting must use the same
         ' format, e.g. "07:05".
         If PASsettings.LocalBackupStartTime = DateTime.Now.ToString("HH:mm") Then
@@ -196,7 +199,8 @@ Public Class BackupLocal
             Dim trgDir As String = PASsettings.LocalBackupTargetFolder + "\" + DateTime.Now.ToString("yyyy-MM-dd")
             Directory.CreateDirectory(trgDir)
             Dim cnt As Short = 1
-            For Each e As String In alBackupLocal
+            ' A copy, so that folders added or removed meanwhile don't end the run.
+            For Each e As String In alBackupLocal.ToArray()
                 ' The per-folder Try lets one failing folder leave the rest to run.
                 Try
                     Dim trgZip As String = trgDir + "\" + Path.GetFileNameWithoutExtension(e) + "_" + DateTime.Now.ToString("yyyy-MM-dd") + ".zip"
@@ -205,15 +209,17 @@ Public Class BackupLocal
                         cnt += 1
                     End While
                     If Directory.Exists(e) Then
-                        Dim zip As New Utilities.Zip.ZipFile(trgZip)
-                        If PASsettings.LocalBackupZipPass.Length > 0 Then
-                            zip.Password = PASsettings.LocalBackupZipPass
-                        End If
-                        zip.AddDirectory(e, Path.GetFileNameWithoutExtension(e))
-                        zip.Save()
-                        zip.Dispose()
+                        Using zip As New Utilities.Zip.ZipFile(trgZip)
+                            If PASsettings.LocalBackupZipPass.Length > 0 Then
+                                zip.Password = PASsettings.LocalBackupZipPass
+                            End If
+                            zip.AddDirectory(e, Path.GetFileNameWithoutExtension(e))
+                            zip.Save()
+                        End Using
+                        RaiseEvent BackupLocal_Status("Local backup: '" + Path.GetFileNameWithoutExtension(e) + "' finished.")
+                    Else
+                        RaiseEvent BackupLocal_Status("Local backup failed. Source folder don't exists!")
                     End If
-                    RaiseEvent BackupLocal_Status("Local backup: '" + Path.GetFileNameWithoutExtension(e) + "' finished.")
                 Catch ex As Exception
                     RaiseEvent BackupLocal_Status("Local backup failed!")
                     Logger.ExLogger("BackupLocal_DoBackup1", ex)

@@ -81,6 +81,7 @@ Public Class BackupLocalTests
         Dim backup As New BackupLocal()
         backup.AddBackupFolder(NewSourceFolder("One"))
         backup.AddBackupFolder(NewSourceFolder("Two"))
+        backup.AddBackupFolder(Path.Combine(NewFolder(), "Gone"))
         backup.ReloadSettings()
         Dim waiter As New StatusWaiter("Local backup ended at:")
         AddHandler backup.BackupLocal_Status, AddressOf waiter.OnStatus
@@ -92,8 +93,9 @@ Public Class BackupLocalTests
             settings.LocalBackup = False
         End Try
 
-        Assert.Equal(3, waiter.Seen.Count)
-        Assert.StartsWith("Local backup ended at:", waiter.Seen(2))
+        Assert.Equal(4, waiter.Seen.Count)
+        Assert.Equal("Local backup failed. Source folder don't exists!", waiter.Seen(2))
+        Assert.StartsWith("Local backup ended at:", waiter.Seen(3))
         Assert.True(File.Exists(Path.Combine(target, Today(), "One_" & Today() & ".zip")))
         Assert.True(File.Exists(Path.Combine(target, Today(), "Two_" & Today() & ".zip")))
         Assert.False(idle.ServiceRunning)
