@@ -48,17 +48,14 @@ Public Class BackupRemote
 
             Dim ZipBackup As String
             ZipBackup = ""
-            Try
-                ' GetFileNameWithoutExtension drops anything after the last dot, so a folder
-                ' named "my.docs" gives the zip name "my_<stamp>.zip" in the temp folder.
-                ZipBackup = IO.Path.GetTempPath & IO.Path.GetFileNameWithoutExtension(sourcePath) & "_" & str & ".zip"
-                Dim z As New Utilities.Zip.ZipFile(ZipBackup)
+            ' GetFileNameWithoutExtension drops anything after the last dot, so a folder
+            ' named "my.docs" gives the zip name "my_<stamp>.zip" in the temp folder.
+            ZipBackup = IO.Path.GetTempPath & IO.Path.GetFileNameWithoutExtension(sourcePath) & "_" & str & ".zip"
+            Using z As New Utilities.Zip.ZipFile(ZipBackup)
                 If PASsettings.RemoteBackupZipPass.Length > 0 Then z.Password = PASsettings.RemoteBackupZipPass
                 z.AddDirectory(sourcePath, IO.Path.GetFileNameWithoutExtension(sourcePath))
                 z.Save()
-                z.Dispose()
-            Catch ex As Exception
-            End Try
+            End Using
 
             Try
                 ' A remote file with the same name is deleted first, so a second run on the
@@ -68,15 +65,13 @@ Public Class BackupRemote
                     ftpConn.FtpDelete(PASsettings.RemoteBackupRemoteDir & "/" & str & "/" & IO.Path.GetFileName(ZipBackup))
                 End If
                 ftpConn.Upload(ZipBackup, PASsettings.RemoteBackupRemoteDir & "/" & str & "/" & IO.Path.GetFileName(ZipBackup))
+            Finally
                 IO.File.Delete(ZipBackup) 'remove tmp
-            Catch ex As Exception
             End Try
 
-            ' The inner Try blocks swallow their own errors, so this message is raised
-            ' whenever connecting and creating the day folder succeeded.
             RaiseEvent BackupRemote_Status("Remote backup: '" & IO.Path.GetFileNameWithoutExtension(sourcePath) & "' finished.")
         Catch ex As Exception
-            ' Only errors from connecting or creating the remote folder get here.
+            ' Errors from connecting, zipping or uploading get here.
             RaiseEvent BackupRemote_Status("Remote backup failed!")
             Logger.ExLogger("BackupRemote_BackupFolder", ex)
         Finally
@@ -154,9 +149,9 @@ Public Class BackupRemote
     Private Sub tBackup_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tBackup.Tick
         'Check to see if there are any files or folders to be backuped.
         If alBackupRemote.Count = 0 OrElse PASsettings.RemoteBackup = False Then
-            ' This stops later ticks, but the current tick still goes on to the time check
-            ' below.
+            ' This stops later ticks, and the current tick ends here too.
             StopService() ' Services can self terminate :)
+            Exit Sub
         End If
 
         'Better to do a string comparison than math when checking Time
@@ -184,8 +179,8 @@ Public Class BackupRemote
                         End Try
                     End If
                 Case 2
-                    'Backup is Fortnightly (assume sunday is end of fortnight?.....change if necessary)
-                    If Date.Now.DayOfWeek = DayOfWeek.Sunday Then
+                    'Backup is Fortnightly: every second Sunday, counting weeks from 1 January of year 1 (a Monday)
+                    If Date.Now.DayOfWeek = DayOfWeek.Sunday AndAlso (Date.Now.Date - Date.MinValue).Days \ 7 Mod 2 = 1 Then
                         Try
                             Dim t As New Thread(New ThreadStart(AddressOf DoUpload))
                             t.IsBackground = True 'Make sure the thread is a Daemon so it is easily cleaned up when the program exits
@@ -234,20 +229,36 @@ Public Class BackupRemote
 
             Dim ZipBackup As String
             ZipBackup = ""
+            Dim zipNames As New ArrayList
 
-            For Each s As String In alBackupRemote
+            ' A copy, so that folders added or removed meanwhile don't end the run.
+            For Each s As String In alBackupRemote.ToArray()
                 Try
                     ZipBackup = IO.Path.GetTempPath & IO.Path.GetFileNameWithoutExtension(s) & "_" & str & ".zip"
+                    ' Folders of the same name get "(1)", "(2)", ..., so that one upload of this
+                    ' run doesn't replace another.
+                    Dim cnt As Integer = 1
+                    While zipNames.Contains(ZipBackup)
+                        ZipBackup = IO.Path.GetTempPath & IO.Path.GetFileNameWithoutExtension(s) & "(" & cnt & ")_" & str & ".zip"
+                        cnt += 1
+                    End While
+                    zipNames.Add(ZipBackup)
                     If IO.Directory.Exists(s) = True Then
-                        Dim z As New Utilities.Zip.ZipFile(ZipBackup)
-                        If PASsettings.RemoteBackupZipPass.Length > 0 Then
-                            z.Password = PASsettings.RemoteBackupZipPass
-                        End If
-                        z.AddDirectory(s, IO.Path.GetFileNameWithoutExtension(s))
-                        z.Save()
-                        z.Dispose()
+                        Using z As New Utilities.Zip.ZipFile(ZipBackup)
+                            If PASsettings.RemoteBackupZipPass.Length > 0 Then
+                                z.Password = PASsettings.RemoteBackupZipPass
+                            End If
+                            z.AddDirectory(s, IO.Path.GetFileNameWithoutExtension(s))
+                            z.Save()
+                        End Using
+                    Else
+                        RaiseEvent BackupRemote_Status("Remote backup failed. Source folder don't exists!")
+                        Continue For
                     End If
                 Catch ex As Exception
+                    RaiseEvent BackupRemote_Status("Remote backup failed!")
+                    Logger.ExLogger("BackupRemote_DoUpload", ex)
+                    Continue For
                 End Try
 
                 Try

@@ -34,7 +34,7 @@ Public Class BackupRemoteTests
     End Sub
 
     <Fact>
-    Public Sub RefusedLoginAndMissingSourceFail()
+    Public Sub RefusedLoginMissingSourceAndFailedUploadFail()
         Using server As New FtpServer()
             PointSettingsAt(server, "wrong")
             Dim backup As New BackupRemote()
@@ -43,8 +43,14 @@ Public Class BackupRemoteTests
 
             backup.BackupFolderPreview(NewSourceFolder("Docs"))
             backup.BackupFolderPreview(Path.Combine(NewFolder(), "missing"))
+            ' A remote folder that isn't on the server makes the upload fail.
+            PointSettingsAt(server, "pass")
+            Dim settings As New clsPASset()
+            settings.RemoteBackupRemoteDir = "missing"
+            backup.ReloadSettings()
+            backup.BackupFolderPreview(NewSourceFolder("Docs"))
 
-            Assert.Equal({"Remote backup failed!", "Remote backup failed. Source folder don't exists!"}, statuses)
+            Assert.Equal({"Remote backup failed!", "Remote backup failed. Source folder don't exists!", "Remote backup failed!"}, statuses)
             Assert.False(Directory.Exists(Path.Combine(server.Root, "backups", Today())))
         End Using
     End Sub
@@ -59,8 +65,14 @@ Public Class BackupRemoteTests
             settings.RemoteBackupStartTime = NextMinute()
 
             Dim backup As New BackupRemote()
+            ' A folder uploaded earlier today and gone since keeps its upload.
+            Dim gone As String = NewSourceFolder("Gone")
+            backup.BackupFolderPreview(gone)
+            Directory.Delete(gone, True)
+            backup.AddBackupFolder(NewSourceFolder("One"))
             backup.AddBackupFolder(NewSourceFolder("One"))
             backup.AddBackupFolder(NewSourceFolder("Two"))
+            backup.AddBackupFolder(gone)
             backup.ReloadSettings()
             Dim waiter As New StatusWaiter("Remote backup ended at:")
             AddHandler backup.BackupRemote_Status, AddressOf waiter.OnStatus
@@ -72,10 +84,15 @@ Public Class BackupRemoteTests
                 settings.RemoteBackup = False
             End Try
 
-            Assert.Equal({"Remote backup: 'One' finished.", "Remote backup: 'Two' finished."}, waiter.Seen.Take(2))
-            Assert.StartsWith("Remote backup ended at:", waiter.Seen(2))
-            Assert.Equal({"One/a.txt", "One/sub/b.txt"}, EntryNames(Path.Combine(server.Root, "backups", Today(), "One_" & Today() & ".zip")))
-            Assert.True(File.Exists(Path.Combine(server.Root, "backups", Today(), "Two_" & Today() & ".zip")))
+            Assert.Equal({"Remote backup: 'One' finished.", "Remote backup: 'One' finished.", "Remote backup: 'Two' finished.",
+                          "Remote backup failed. Source folder don't exists!"}, waiter.Seen.Take(4))
+            Assert.StartsWith("Remote backup ended at:", waiter.Seen(4))
+            Dim uploaded As String = Path.Combine(server.Root, "backups", Today())
+            Assert.Equal({"One/a.txt", "One/sub/b.txt"}, EntryNames(Path.Combine(uploaded, "One_" & Today() & ".zip")))
+            ' The second folder named One doesn't replace the first.
+            Assert.Equal({"One/a.txt", "One/sub/b.txt"}, EntryNames(Path.Combine(uploaded, "One(1)_" & Today() & ".zip")))
+            Assert.True(File.Exists(Path.Combine(uploaded, "Two_" & Today() & ".zip")))
+            Assert.True(File.Exists(Path.Combine(uploaded, "Gone_" & Today() & ".zip")))
         End Using
     End Sub
 End Class
