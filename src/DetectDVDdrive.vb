@@ -48,16 +48,20 @@ Public Class DetectDVDdrive
 
     Public Sub StopService()
         If m_ServiceRunning AndAlso Not myDVDDeviceDetector Is Nothing Then
+            ' A disable scan from start or a drive arrival ends first, so it can't switch devices
+            ' off after the enabling scan below.
+            thrDeviceEnabler.Join()
             'enable device (set false for disable, true for enable)
             thrDeviceEnabler = New Threading.Thread(AddressOf DVDDeviceEnable)
             thrDeviceEnabler.Name = "enable"
             thrDeviceEnabler.IsBackground = True
-            ' StopService does not wait for this thread, so devices may still be switching on
-            ' after it returns and ServiceRunning reads False.
             thrDeviceEnabler.Start()
             RemoveHandler myDVDDeviceDetector.DeviceArrived, AddressOf DVDDeviceDetector_DeviceArrived
             myDVDDeviceDetector.Dispose()
             myDVDDeviceDetector = Nothing
+            ' StopService returns only after the enabling scan has finished, so a new start
+            ' can't run beside it.
+            thrDeviceEnabler.Join()
             thrDeviceEnabler = Nothing
             m_ServiceRunning = False
         End If
@@ -86,30 +90,31 @@ Public Class DetectDVDdrive
         Else
             EnableDevice = True
         End If
-        Dim searcher As New Management.ManagementObjectSearcher("SELECT * From Win32_PnPEntity")
+        Using searcher As New Management.ManagementObjectSearcher("SELECT * From Win32_PnPEntity"), devices As Management.ManagementObjectCollection = searcher.Get
 
-        For Each device As Management.ManagementObject In searcher.Get
-            Try
-                DeviceID = CStr(device("DeviceID"))
-                ' A device without a ClassGuid makes ToUpper throw; the empty Catch below skips
-                ' that device and the scan goes on.
-                ClassGuid = CStr(device("ClassGuid")).ToUpper
-                ' The comparison is case-sensitive against the upper-cased value, so this literal
-                ' must stay upper case.
-                If ClassGuid = "{4D36E965-E325-11CE-BFC1-08002BE10318}" Then
-                    DeviceHelper.SetDeviceEnabled(New Guid(ClassGuid), DeviceID, EnableDevice)
-                    If Threading.Thread.CurrentThread.Name = "disable" Then
-                        ' This event fires on the worker thread, so a Windows Forms handler must
-                        ' marshal to the UI thread before touching controls.
-                        RaiseEvent DVDdetected("Drive: " & DeviceID & " disabled!")
-                    Else
-                        RaiseEvent DVDdetected("Drive: " & DeviceID & " enabled!")
+            For Each device As Management.ManagementObject In devices
+                Try
+                    DeviceID = CStr(device("DeviceID"))
+                    ' A device without a ClassGuid makes ToUpper throw; the Catch below logs and
+                    ' skips that device, and the scan goes on.
+                    ClassGuid = CStr(device("ClassGuid")).ToUpper
+                    ' The comparison is case-sensitive against the upper-cased value, so this literal
+                    ' must stay upper case.
+                    If ClassGuid = "{4D36E965-E325-11CE-BFC1-08002BE10318}" Then
+                        DeviceHelper.SetDeviceEnabled(New Guid(ClassGuid), DeviceID, EnableDevice)
+                        If Threading.Thread.CurrentThread.Name = "disable" Then
+                            ' This event fires on the worker thread, so a Windows Forms handler must
+                            ' marshal to the UI thread before touching controls.
+                            RaiseEvent DVDdetected("Drive: " & DeviceID & " disabled!")
+                        Else
+                            RaiseEvent DVDdetected("Drive: " & DeviceID & " enabled!")
+                        End If
                     End If
-                End If
-            Catch ex As Exception
-
-            End Try
-        Next
+                Catch ex As Exception
+                    Logger.ExLogger("DetectDVDdrive_DVDDeviceEnable", ex)
+                End Try
+            Next
+        End Using
 
     End Sub
 

@@ -46,6 +46,9 @@ Public Class DetectUSBdrive
 
     Public Sub StopService()
         If m_ServiceRunning AndAlso Not myUSBDeviceDetector Is Nothing Then
+            ' A disable scan from start or a drive arrival ends first, so it can't switch devices
+            ' off after the enabling scan below.
+            thrDeviceEnabler.Join()
             'enable device (set false for disable, true for enable)
             thrDeviceEnabler = New Threading.Thread(AddressOf USBDeviceEnable)
             thrDeviceEnabler.Name = "enable"
@@ -82,25 +85,26 @@ Public Class DetectUSBdrive
             Else
                 EnableDevice = True
             End If
-            Dim searcher As New Management.ManagementObjectSearcher("SELECT * From Win32_PnPEntity")
-            For Each device As Management.ManagementObject In searcher.Get
-                DeviceID = CStr(device("DeviceID"))
-                ClassGuid = CStr(device("ClassGuid"))
-                ' The prefix test ignores case, and each matching device is passed with its own
-                ' class GUID.
-                If DeviceID.StartsWith("USBSTOR", StringComparison.OrdinalIgnoreCase) Then
-                    ' A missing or malformed ClassGuid makes New Guid throw, which ends the whole
-                    ' scan rather than skipping one device; the Catch below logs it.
-                    DeviceHelper.SetDeviceEnabled(New Guid(ClassGuid), DeviceID, EnableDevice)
-                    If Threading.Thread.CurrentThread.Name = "disable" Then
-                        ' Raised on the worker thread, so UI handlers must marshal before touching
-                        ' controls.
-                        RaiseEvent USBdetected("Drive: " & DeviceID & " disabled!")
-                    Else
-                        RaiseEvent USBdetected("Drive: " & DeviceID & " enabled!")
+            Using searcher As New Management.ManagementObjectSearcher("SELECT * From Win32_PnPEntity"), devices As Management.ManagementObjectCollection = searcher.Get
+                For Each device As Management.ManagementObject In devices
+                    DeviceID = CStr(device("DeviceID"))
+                    ClassGuid = CStr(device("ClassGuid"))
+                    ' The prefix test ignores case, and each matching device is passed with its own
+                    ' class GUID.
+                    If DeviceID.StartsWith("USBSTOR", StringComparison.OrdinalIgnoreCase) Then
+                        ' A missing or malformed ClassGuid makes New Guid throw, which ends the whole
+                        ' scan rather than skipping one device; the Catch below logs it.
+                        DeviceHelper.SetDeviceEnabled(New Guid(ClassGuid), DeviceID, EnableDevice)
+                        If Threading.Thread.CurrentThread.Name = "disable" Then
+                            ' Raised on the worker thread, so UI handlers must marshal before touching
+                            ' controls.
+                            RaiseEvent USBdetected("Drive: " & DeviceID & " disabled!")
+                        Else
+                            RaiseEvent USBdetected("Drive: " & DeviceID & " enabled!")
+                        End If
                     End If
-                End If
-            Next
+                Next
+            End Using
         Catch ex As Exception
             Logger.ExLogger("DetectUSBdrive_USBDeviceEnable", ex)
         End Try
