@@ -241,15 +241,15 @@ Public Class Disconnecter
     ''' <summary>
     ''' Gets the current connections in the given state
     ''' </summary>
-    ''' <param name="state__1">The state to filter on</param>
+    ''' <param name="filterState">The state to filter on</param>
     ''' <returns>A string array describing the connections</returns>
-    Public Shared Function Connections(ByVal state__1 As State) As String()
+    Public Shared Function Connections(ByVal filterState As State) As String()
         Dim rows As MIB_TCPROW() = GetTcpTable()
 
         Dim list As New ArrayList()
 
         For Each row As MIB_TCPROW In rows
-            If state__1 = State.All OrElse state__1 = row.dwState Then
+            If filterState = State.All OrElse filterState = row.dwState Then
                 Dim localAddress As String = IPIntToString(row.dwLocalAddr) & ":" & ntohs(row.dwLocalPort)
                 Dim remoteAddress As String = IPIntToString(row.dwRemoteAddr) & ":" & ntohs(row.dwRemotePort)
                 ' The last two fields are the state name and its number, e.g. "Established-5";
@@ -458,13 +458,9 @@ Public Class Disconnecter
     ''' <param name="myIP"></param>
     ''' <returns>Boolean is true if myIP is in range between startIp and endIP</returns>
     Public Shared Function IsInRange(ByVal startIP As String, ByVal endIP As String, ByVal myIP As String) As Boolean
-        Dim _startIP As IPAddress = IPAddress.Parse(startIP)
-        Dim _endIP As IPAddress = IPAddress.Parse(endIP)
-        Dim _myIP As IPAddress = IPAddress.Parse(myIP)
-
-        Dim startBytes As Byte() = _startIP.GetAddressBytes()
-        Dim endBytes As Byte() = _endIP.GetAddressBytes()
-        Dim myBytes As Byte() = _myIP.GetAddressBytes()
+        Dim startBytes As Byte() = IPAddress.Parse(startIP).GetAddressBytes()
+        Dim endBytes As Byte() = IPAddress.Parse(endIP).GetAddressBytes()
+        Dim myBytes As Byte() = IPAddress.Parse(myIP).GetAddressBytes()
 
         Array.Reverse(startBytes)
         Array.Reverse(endBytes)
