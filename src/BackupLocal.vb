@@ -77,15 +77,13 @@ Public Class BackupLocal
     ''' </summary>
     Public ReadOnly Property Count() As Short
         Get
-            Dim ret As Short = alBackupLocal.Count
-            Return ret
+            Return alBackupLocal.Count
         End Get
     End Property
 
     Public ReadOnly Property ServiceRunning As Boolean
         Get
-            Dim ret As Boolean = m_ServiceRunning
-            Return ret
+            Return m_ServiceRunning
         End Get
     End Property
 
