@@ -14,16 +14,15 @@ Public Class ActionDescConverter
                 Dim _arg As String() = values(1).Split(";")
                 Select Case CType(_arg(0), BlockVolumeControl.eVolumeControlType)
                     Case BlockVolumeControl.eVolumeControlType.Fixed
-                        s = "Fixed volume: " & _arg(1).ToString
+                        s = "Fixed volume: " & _arg(1)
                     Case BlockVolumeControl.eVolumeControlType.Range
-                        s = "Range volume: " & _arg(1).ToString & "-" & _arg(2).ToString
+                        s = "Range volume: " & _arg(1) & "-" & _arg(2)
                 End Select
 
             Case MainAction.eCustomAction.Magic_Corner
                 ' Splits camel case and normalises it: "TopLeft" becomes "Top left".
-                Dim _charArray As Char() = s.ToCharArray()
                 Dim _sb As New StringBuilder()
-                For Each ch As Char In _charArray
+                For Each ch As Char In s.ToCharArray()
                     If Char.IsUpper(ch) Then
                         _sb.Append(" ")
                     End If
