@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Same scheme as the optical drive class, but it matches USB mass-storage devices by DeviceID
-''' prefix and logs failures.
+''' prefix.
 ''' </summary>
 Public Class DetectUSBdrive
     Private myUSBDeviceDetector As DriveDetector
