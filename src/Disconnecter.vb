@@ -271,9 +271,6 @@ Public Class Disconnecter
         ' At most one address is closed per call, though CloseRemoteIP closes every row to
         ' that address.
         Dim rows As MIB_TCPROW() = GetTcpTable()
-        If rows Is Nothing Then
-            Return ""
-        End If
 
         Dim remoteIP As String
         For Each row As MIB_TCPROW In rows
